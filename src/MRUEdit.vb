@@ -1,0 +1,142 @@
+Imports System.ComponentModel
+Imports System.ComponentModel.Design
+Imports System.Windows.Forms
+Imports VelmeNex.StrataFrame.Business
+Imports VelmeNex.StrataFrame.UI.Windows.Forms
+
+''' <summary>
+''' Recent-entries editor bound to one business object field through IBusinessBindable.
+''' </summary>
+Public Class MRUEdit
+	Inherits DevExpress.XtraEditors.MRUEdit
+	Implements IBusinessBindable, IInitializeBusinessObject
+
+#Region " Properties "
+
+	<Browsable(False)> _
+	Public Property ControlSourceUpdateMode As ControlUpdateMode
+		Get
+			Return _ControlSourceUpdateMode
+		End Get
+		Set(ByVal value As ControlUpdateMode)
+			_ControlSourceUpdateMode = value
+		End Set
+	End Property
+
+	<Category("StrataFrame: Framework")> _
+	<Description("Determines how the data source will be updated from the interaction with the control.")> _
+	Public Property DataSourceUpdateMode() As DataSourceUpdateMode Implements IBusinessBindable.DataSourceUpdateMode
+		Get
+			Return _BindingUpdateMode
+		End Get
+		Set(ByVal value As DataSourceUpdateMode)
+			_BindingUpdateMode = value
+		End Set
+	End Property
+
+	Public Property BindingEditable As Boolean Implements IBusinessBindable.Editable
+		Get
+			' Enabled doubles as the editable state, so turning off editing disables the whole
+			' control.
+			Return Me.Enabled
+		End Get
+		Set(ByVal value As Boolean)
+			Me.Enabled = value
+		End Set
+	End Property
+
+	<Browsable(False)> Public Property BindingField As String = "" Implements IBusinessBindable.Field
+
+	<Browsable(False)> _
+	Public Property BusinessObject() As BusinessLayerBase Implements IBusinessBindable.BusinessObject
+		Get
+			' lazy evaluating so we can check if we are supposed to have it
+			If Not _BusinessObjectEvaluated Then
+				' Set first so the lookup runs once per reset of the flag, even when it
+				' throws.
+				_BusinessObjectEvaluated = True
+				Try
+					' Any exception is caught and ignored, and the field keeps its previous
+					' value.
+					BusinessBasics.DefaultBusinessObjectToFormPrimary(Me.DesignMode, _BusinessObject, DirectCast(Me.GetService(GetType(IDesignerHost)), IDesignerHost))
+				Catch ex As Exception
+				End Try
+			End If
+
+			Return _BusinessObject
+		End Get
+		Set(ByVal value As BusinessLayerBase)
+			' Registration is skipped in design mode and for Nothing.
+			If Not Me.DesignMode AndAlso Not value Is Nothing Then value.AddToListOfBoundControls(Me)
+			' Only a BusinessLayer or Nothing casts here. The evaluated flag stays as it was,
+			' so a later first read can still run the default lookup.
+			_BusinessObject = DirectCast(value, BusinessLayer)
+		End Set
+	End Property
+
+	<Browsable(False)> Public Property BindingProperty As String = "Text" Implements IBusinessBindable.Property
+
+	<DefaultValue(False)> _
+	<Category("StrataFrame: Framework")> _
+	<Editor("VelmeNex.StrataFrame.Extensibility.BindingPropertyEditor, VelmeNex StrataFrame Extensibility, Version=1.7.0.0, Culture=neutral, PublicKeyToken=99fe9917f71608a7", GetType(System.Drawing.Design.UITypeEditor))> _
+	<Description("The property on this control to which the data is bound.")> _
+	Public Property [IgnoreManageUIReadOnlyState]() As Boolean
+
+	<Browsable(False)> _
+	Public Property BindingFormat As String = "" Implements IBusinessBindable.Format
+#End Region
+
+#Region " ShouldSerialize Functions "
+
+	Private Function ShouldSerializeBusinessObject() As Boolean
+		Return _BusinessObject IsNot Nothing
+	End Function
+
+	Private Sub ResetBusinessObject()
+		_BusinessObject = Nothing
+	End Sub
+
+	Private Function ShouldSerializeControlSourceUpdateMode() As Boolean
+		' Serialized only when it is not OnPropertyChanged, which is also the field's initial
+		' value.
+		Return ControlSourceUpdateMode <> System.Windows.Forms.ControlUpdateMode.OnPropertyChanged
+	End Function
+
+	Private Sub ResetControlSourceUpdateMode()
+		ControlSourceUpdateMode = System.Windows.Forms.ControlUpdateMode.OnPropertyChanged
+	End Sub
+
+	Private Function ShouldSerializeDataSourceUpdateMode() As Boolean Implements IBusinessBindable.ShouldSerializeBindingUpdateMode
+		Return DataSourceUpdateMode <> System.Windows.Forms.DataSourceUpdateMode.OnPropertyChanged
+	End Function
+
+	Private Sub ResetDataSourceUpdateMode() Implements IBusinessBindable.ResetBindingUpdateMode
+		DataSourceUpdateMode = System.Windows.Forms.DataSourceUpdateMode.OnPropertyChanged
+	End Sub
+
+#End Region
+
+#Region " Internal Properties "
+
+	Public Property BusinessObjectEvaluated As Boolean Implements IInitializeBusinessObject.BusinessObjectEvaluated
+		Get
+			Return _BusinessObjectEvaluated
+		End Get
+		Set(ByVal value As Boolean)
+			' False forces the default lookup to run again on the next read of BusinessObject.
+			_BusinessObjectEvaluated = value
+		End Set
+	End Property
+
+#End Region
+
+#Region " Private Variables "
+
+	Private _BusinessObject As BusinessLayer
+	Private _BindingUpdateMode As DataSourceUpdateMode = System.Windows.Forms.DataSourceUpdateMode.OnPropertyChanged
+	Private _ControlSourceUpdateMode As ControlUpdateMode = System.Windows.Forms.ControlUpdateMode.OnPropertyChanged
+	Private _BusinessObjectEvaluated As Boolean = False
+
+#End Region
+
+End Class

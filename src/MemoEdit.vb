@@ -1,0 +1,145 @@
+Imports System.ComponentModel
+Imports System.ComponentModel.Design
+Imports System.Windows.Forms
+Imports VelmeNex.StrataFrame.Business
+Imports VelmeNex.StrataFrame.UI.Windows.Forms
+
+''' <summary>
+''' Memo editor bound to one business object field through IBusinessBindable.
+''' </summary>
+Public Class MemoEdit
+	Inherits DevExpress.XtraEditors.MemoEdit
+	Implements IBusinessBindable, IInitializeBusinessObject
+
+#Region " Properties "
+
+	<Browsable(False)> _
+	Public Property ControlSourceUpdateMode As ControlUpdateMode
+		Get
+			Return _ControlSourceUpdateMode
+		End Get
+		Set(ByVal value As ControlUpdateMode)
+			_ControlSourceUpdateMode = value
+		End Set
+	End Property
+
+	<Category("StrataFrame: Framework")> _
+	<Description("Determines how the data source will be updated from the interaction with the control.")> _
+	Public Property DataSourceUpdateMode() As DataSourceUpdateMode Implements IBusinessBindable.DataSourceUpdateMode
+		Get
+			Return _BindingUpdateMode
+		End Get
+		Set(ByVal value As DataSourceUpdateMode)
+			_BindingUpdateMode = value
+		End Set
+	End Property
+
+	Public Property BindingEditable As Boolean Implements IBusinessBindable.Editable
+		Get
+			' Editable maps to Enabled, so a non-editable memo is disabled rather than
+			' read-only.
+			Return Me.Enabled
+		End Get
+		Set(ByVal value As Boolean)
+			Me.Enabled = value
+		End Set
+	End Property
+
+	<Browsable(False)> Public Property BindingField As String = "" Implements IBusinessBindable.Field
+
+	<Browsable(False)> _
+	Public Property BusinessObject() As BusinessLayerBase Implements IBusinessBindable.BusinessObject
+		Get
+			' lazy evaluating so we can check if we are supposed to have it
+			If Not _BusinessObjectEvaluated Then
+				' Marked first so that a throwing lookup runs only once until
+				' BusinessObjectEvaluated is reset.
+				_BusinessObjectEvaluated = True
+				Try
+					' Errors are ignored and leave the field unchanged, possibly Nothing.
+					BusinessBasics.DefaultBusinessObjectToFormPrimary(Me.DesignMode, _BusinessObject, DirectCast(Me.GetService(GetType(IDesignerHost)), IDesignerHost))
+				Catch ex As Exception
+				End Try
+			End If
+
+			Return _BusinessObject
+		End Get
+		Set(ByVal value As BusinessLayerBase)
+			' Only a non-null value at run time registers this control with the business
+			' object.
+			If Not Me.DesignMode AndAlso Not value Is Nothing Then value.AddToListOfBoundControls(Me)
+			' Anything that is not a BusinessLayer fails this cast. The evaluated flag is left
+			' alone, so the first later read still runs the default lookup.
+			_BusinessObject = DirectCast(value, BusinessLayer)
+		End Set
+	End Property
+
+	''' <summary>
+	''' By default, bound data goes through the control's Text property.
+	''' </summary>
+	<Browsable(False)> Public Property BindingProperty As String = "Text" Implements IBusinessBindable.Property
+
+	<DefaultValue(False)> _
+	<Category("StrataFrame: Framework")> _
+	<Editor("VelmeNex.StrataFrame.Extensibility.BindingPropertyEditor, VelmeNex StrataFrame Extensibility, Version=1.7.0.0, Culture=neutral, PublicKeyToken=99fe9917f71608a7", GetType(System.Drawing.Design.UITypeEditor))> _
+	<Description("The property on this control to which the data is bound.")> _
+	Public Property IgnoreManageUIReadOnlyState() As Boolean
+
+	<Browsable(False)> _
+	Public Property BindingFormat As String = "" Implements IBusinessBindable.Format
+#End Region
+
+#Region " ShouldSerialize Functions "
+
+	Private Function ShouldSerializeBusinessObject() As Boolean
+		' Without this, the designer writes no BusinessObject assignment when none is set.
+		Return _BusinessObject IsNot Nothing
+	End Function
+
+	Private Sub ResetBusinessObject()
+		_BusinessObject = Nothing
+	End Sub
+
+	Private Function ShouldSerializeControlSourceUpdateMode() As Boolean
+		Return ControlSourceUpdateMode <> System.Windows.Forms.ControlUpdateMode.OnPropertyChanged
+	End Function
+
+	Private Sub ResetControlSourceUpdateMode()
+		ControlSourceUpdateMode = System.Windows.Forms.ControlUpdateMode.OnPropertyChanged
+	End Sub
+
+	Private Function ShouldSerializeDataSourceUpdateMode() As Boolean Implements IBusinessBindable.ShouldSerializeBindingUpdateMode
+		' Kept in step with the field's initial value, so only a non-default mode is
+		' serialized.
+		Return DataSourceUpdateMode <> System.Windows.Forms.DataSourceUpdateMode.OnPropertyChanged
+	End Function
+
+	Private Sub ResetDataSourceUpdateMode() Implements IBusinessBindable.ResetBindingUpdateMode
+		DataSourceUpdateMode = System.Windows.Forms.DataSourceUpdateMode.OnPropertyChanged
+	End Sub
+
+#End Region
+
+#Region " Internal Properties "
+
+	Public Property BusinessObjectEvaluated As Boolean Implements IInitializeBusinessObject.BusinessObjectEvaluated
+		Get
+			Return _BusinessObjectEvaluated
+		End Get
+		Set(ByVal value As Boolean)
+			_BusinessObjectEvaluated = value
+		End Set
+	End Property
+
+#End Region
+
+#Region " Private Variables "
+
+	Private _BusinessObject As BusinessLayer
+	Private _BindingUpdateMode As DataSourceUpdateMode = System.Windows.Forms.DataSourceUpdateMode.OnPropertyChanged
+	Private _ControlSourceUpdateMode As ControlUpdateMode = System.Windows.Forms.ControlUpdateMode.OnPropertyChanged
+	Private _BusinessObjectEvaluated As Boolean = False
+
+#End Region
+
+End Class
