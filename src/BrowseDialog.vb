@@ -85,7 +85,7 @@ Public Class BrowseDialog
             If diagDialog.SelectedPrimaryKey Is Nothing Then
                 _BusinessObject.Navigate(BusinessNavigationDirection.None)
             Else
-                _BusinessObject.NavigateToPrimaryKey(diagDialog.SelectedPrimaryKey.GetValues)
+                _BusinessObject.NavigateToPrimaryKey(CType(diagDialog.SelectedPrimaryKey, PrimaryKeyValue).GetValues)
             End If
         End If
         ' The handler is detached before Close and Dispose so the disposed window keeps no

@@ -27,6 +27,11 @@ Public Class BrowseDialogFieldSelection
             Return _AdjustedSearchFields
         End Get
     End Property
+    ''' <summary>
+    ''' The form that holds the selection; the window's designer sets it.
+    ''' </summary>
+    <System.ComponentModel.Browsable(False)> _
+    Public Property ParentContainer() As IContainerControl
     Public Sub New()
 
         ' This call is required by the Windows Form Designer.

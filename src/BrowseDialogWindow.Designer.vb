@@ -128,6 +128,7 @@ Partial Class BrowseDialogWindow
         'cmdOK
         '
         Me.cmdOK.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.cmdOK.Enabled = False
         Me.cmdOK.Location = New System.Drawing.Point(492, 387)
         Me.cmdOK.Name = "cmdOK"
         Me.cmdOK.ParentContainer = Me

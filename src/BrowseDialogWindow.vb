@@ -437,12 +437,12 @@ Public Class BrowseDialogWindow : Inherits StandardForm
 			.Location = New Point(_Spacer, _Spacer)
 			.Width = .Parent.Width - 20
 			' The panel height reaches just below the last control. When that is taller than
-			' the parent, the width is reduced by the size box width so the scroll bar does
+			' the parent, the width is reduced by the scroll bar width so the scroll bar does
 			' not cover the fields.
 			.Height = _Controls(_Controls.Count - 1).Bottom + _Spacer
 
 			If .Height > .Parent.Height Then
-				.Width -= ScrollBarRenderer.GetSizeBoxSize(Me.CreateGraphics, System.Windows.Forms.VisualStyles.ScrollBarState.Normal).Width
+				.Width -= SystemInformation.VerticalScrollBarWidth
 			End If
 			.Anchor = (AnchorStyles.Top Or AnchorStyles.Left Or AnchorStyles.Right)
 		End With
@@ -696,11 +696,11 @@ Public Class BrowseDialogWindow : Inherits StandardForm
 			ElseIf CurrentControl.GetType Is GetType(ComboBox) Then
 				Dim SearchCombo As ComboBox = CType(CurrentControl, ComboBox)
 				Width = 0
-				' Combo width is the widest Description entry plus 40. This needs the
-				' DataSource to be a DataTable with a Description column.
+				' Combo width is the widest displayed entry plus 40. This needs the
+				' DataSource to be a DataTable holding the DisplayMember column.
 				For RowIdx = 0 To CType(SearchCombo.DataSource, DataTable).Rows.Count - 1
 					CurrentDataRow = CType(SearchCombo.DataSource, DataTable).Rows(RowIdx)
-					FontSize = ControlG.MeasureString(CStr(CurrentDataRow.Item("Description")), SearchCombo.Font)
+					FontSize = ControlG.MeasureString(CStr(CurrentDataRow.Item(SearchCombo.DisplayMember)), SearchCombo.Font)
 					If FontSize.Width > Width Then Width = CInt(FontSize.Width)
 				Next
 				Width += 40
@@ -713,9 +713,9 @@ Public Class BrowseDialogWindow : Inherits StandardForm
 				Dim CO As DateTimePicker = CType(CurrentControl, DateTimePicker)
 				FontSize = ControlG.MeasureString(CO.CustomFormat, CO.Font)
 				Width = Convert.ToInt32(FontSize.Width + 30)
-				' Date width is the format text plus 30, plus the scroll bar size box width
-				' and the check box glyph width.
-				Width += ScrollBarRenderer.GetSizeBoxSize(ControlG, System.Windows.Forms.VisualStyles.ScrollBarState.Normal).Width
+				' Date width is the format text plus 30, plus the scroll bar width and the
+				' check box glyph width.
+				Width += SystemInformation.VerticalScrollBarWidth
 				Width += CheckBoxRenderer.GetGlyphSize(ControlG, System.Windows.Forms.VisualStyles.CheckBoxState.UncheckedNormal).Width
 				AnchorControl = False
 				CO = Nothing

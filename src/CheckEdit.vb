@@ -91,7 +91,7 @@ Public Class CheckEdit
 	''' property change events via Event Handlers on the Page.</remarks>
 	<System.ComponentModel.Bindable(False)> _
 	<System.ComponentModel.Description("The object in which the property on this control is bound.")> _
-	<System.ComponentModel.DefaultValue(GetType(System.ComponentModel.BindingCompleteState), "")> _
+	<System.ComponentModel.DefaultValue(GetType(System.Windows.Forms.BindingCompleteState), "")> _
 	<System.ComponentModel.Category("StrataFrame: Framework")> _
 	Public Property BusinessObject() As BusinessLayerBase Implements IBusinessBindable.BusinessObject
 		Get

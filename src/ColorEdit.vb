@@ -187,7 +187,7 @@ Public Class ColorEdit
   Private _BindingUpdateMode As DataSourceUpdateMode = DataSourceUpdateMode.OnPropertyChanged
   <Category(BindingPropertyUpdateModeCategory), _
    Description(BindingPropertyUpdateModeDescription)> _
-  Public Property DataSourceUpdateMode() As DataSourceUpdateMode
+  Public Property DataSourceUpdateMode() As DataSourceUpdateMode Implements IBusinessBindable.BindingUpdateMode
     Get
       Return _BindingUpdateMode
     End Get

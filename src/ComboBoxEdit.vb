@@ -407,7 +407,7 @@ Partial Public Class ComboBoxEdit
 #End Region
 
 #Region " Control Binding Properties and Methods "
-    Public Property ControlSourceUpdateMode() As ControlUpdateMode
+    Public Property ControlSourceUpdateMode() As ControlUpdateMode Implements IBusinessBindable.ControlSourceUpdateMode
         Get
             Return _ControlSourceUpdateMode
         End Get
@@ -564,7 +564,7 @@ Partial Public Class ComboBoxEdit
     ''' As of version 2.1, the Bindings need to be processed for ever instance of a binding control 
     ''' being added to the form.  This appraoch initially checks if the cotnrol is on the form and is bound 
     ''' to determine if a default business object needs to be populated.</remarks>
-    Public Property BusinessObjectEvaluated() As Boolean Implements IBusinessBindable.BusinessObjectEvaluated
+    Public Property BusinessObjectEvaluated() As Boolean Implements IInitializeBusinessObject.BusinessObjectEvaluated
         Get
             Return _BusinessObjectEvaluated
         End Get
@@ -598,7 +598,7 @@ Partial Public Class ComboBoxEdit
 
 #Region " Implementation of the Initialize On Load "
 
-    Public Property ParentContainer() As IContainerControl Implements IInitializeBusinessObject.ParentContainer
+    Public Property ParentContainer() As IContainerControl Implements IInitOnFormLoad.ParentContainer
         Get
             ' Any failure while looking up the designer host is swallowed, and the stored
             ' value is returned unchanged.
@@ -657,7 +657,7 @@ Partial Public Class ComboBoxEdit
     <Description("Sets or retrieves the priority that the business object will be initialized in the container in which it is contained.")> _
   <Category("StrataFrame: Framework")> _
   <DefaultValue(GetType(Integer), "25")> _
-  Public Property InitializationPriority() As Integer Implements IInitializeBusinessObject.InitializationPriority
+  Public Property InitializationPriority() As Integer Implements IInitOnFormLoad.InitializationPriority
         Get
             Return _InitializationPriority
         End Get
@@ -670,7 +670,7 @@ Partial Public Class ComboBoxEdit
         RaiseEvent ParentFormLoading()
     End Sub
 
-    Protected Sub InitializeObject()
+    Protected Sub InitializeObject() Implements IInitOnFormLoad.InitializeObject
         ' The list is filled on load only when PopulateOnLoad is AsDefined and the control has
         ' a non-blank Name. _Loaded is set in every case.
         If _PopulateOnLoad = PopulateOnLoadOptions.AsDefined AndAlso Me.Name.Trim.Length > 0 Then Requery()
@@ -683,11 +683,11 @@ Partial Public Class ComboBoxEdit
     Public Sub Requery() Implements IListControl.Requery
         ' An empty array, not Nothing, is passed, so the population code always receives a
         ' parameter list, possibly of length zero.
-        PopulateCombo(New Object() {})
+        PopulateList(New Object() {})
     End Sub
 
     Public Sub Requery(ByVal ParamArray Parameters() As Object) Implements IListControl.Requery
-        PopulateCombo(Parameters)
+        PopulateList(Parameters)
     End Sub
 
     Private Sub PopulateList(ByVal ParamArray Parameters() As Object) Implements IListControl.PopulateList

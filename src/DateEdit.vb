@@ -84,7 +84,7 @@ Public Class DateEdit
 
     <Category("StrataFrame: Framework")> _
     <Description("Determines how the data source will be updated from the interaction with the control.")> _
-    Public Property DataSourceUpdateMode() As System.Windows.Forms.DataSourceUpdateMode
+    Public Property DataSourceUpdateMode() As System.Windows.Forms.DataSourceUpdateMode Implements IBusinessBindable.BindingUpdateMode
         Get
             Return _BindingUpdateMode
         End Get
@@ -158,7 +158,7 @@ Public Class DateEdit
     <DefaultValue(False)> _
     <Description("The property on this control to which the data is bound.")> _
     <Editor("VelmeNex.StrataFrame.Extensibility.BindingPropertyEditor, VelmeNex StrataFrame Extensibility, Version=1.7.0.0, Culture=neutral, PublicKeyToken=99fe9917f71608a7", GetType(System.Drawing.Design.UITypeEditor))> _
-    Public Property IgnoreManageUIReadOnlyState() As Boolean
+    Public Property IgnoreManageUIReadOnlyState() As Boolean Implements IBusinessBindable.IgnoreManageUIReadOnlyState
         Get
             Return _IgnoreManageUIReadOnlyState
         End Get
@@ -211,7 +211,7 @@ Public Class DateEdit
     ''' Setting this back to False makes the next BusinessObject read attempt the default lookup
     ''' again.
     ''' </summary>
-    Public Property BusinessObjectEvaluated() As Boolean Implements IBusinessBindable.BusinessObjectEvaluated
+    Public Property BusinessObjectEvaluated() As Boolean Implements IInitializeBusinessObject.BusinessObjectEvaluated
         Get
             Return _BusinessObjectEvaluated
         End Get

@@ -361,7 +361,7 @@ Public Class EnhancedList
     ''' Population happens at load only when PopulateOnLoad is Requery. Values then come from
     ''' ListPopulating.
     ''' </summary>
-    Protected Sub InitializeObject()
+    Protected Sub InitializeObject() Implements IInitOnFormLoad.InitializeObject
         If Me._PopulateOnLoad = PopulateOnLoadOptions.Requery Then
             Me.Requery()
         End If

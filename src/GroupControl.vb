@@ -51,7 +51,7 @@ Public Class GroupControl
     ''' </summary>
     <ComponentModel.Category("StrataFrame: Framework")> _
 <ComponentModel.Description("Determines how the data source will be updated from the interaction with the control.")> _
-    Public Property DataSourceUpdateMode() As System.Windows.Forms.DataSourceUpdateMode
+    Public Property DataSourceUpdateMode() As System.Windows.Forms.DataSourceUpdateMode Implements IBusinessBindable.BindingUpdateMode
         Get
             Return _BindingUpdateMode
         End Get
@@ -134,7 +134,7 @@ Public Class GroupControl
     <System.ComponentModel.Description("The property on this control to which the data is bound.")> _
     <System.ComponentModel.Editor("VelmeNex.StrataFrame.Extensibility.BindingPropertyEditor, VelmeNex StrataFrame Extensibility, Version=1.7.0.0, Culture=neutral, PublicKeyToken=99fe9917f71608a7", _
                      GetType(System.Drawing.Design.UITypeEditor))> _
-    Public Property IgnoreManageUIReadOnlyState() As Boolean
+    Public Property IgnoreManageUIReadOnlyState() As Boolean Implements IBusinessBindable.IgnoreManageUIReadOnlyState
         Get
             Return _IgnoreManageUIReadOnlyState
         End Get

@@ -192,7 +192,7 @@ Public Class MaintenanceFormBarManager
     End Property
     Private _IncludeNavigationButtons As Boolean = True
 
-    Public Property ParentContainer() As IContainerControl
+    Public Property ParentContainer() As IContainerControl Implements IInitOnFormLoad.ParentContainer
         Get
             ' Design time only. The container is taken from the designer's root component
             ' unless this component is itself being designed.

@@ -14,7 +14,7 @@ Public Class MemoEdit
 #Region " Properties "
 
 	<Browsable(False)> _
-	Public Property ControlSourceUpdateMode As ControlUpdateMode
+	Public Property ControlSourceUpdateMode As ControlUpdateMode Implements IBusinessBindable.ControlSourceUpdateMode
 		Get
 			Return _ControlSourceUpdateMode
 		End Get
@@ -25,7 +25,7 @@ Public Class MemoEdit
 
 	<Category("StrataFrame: Framework")> _
 	<Description("Determines how the data source will be updated from the interaction with the control.")> _
-	Public Property DataSourceUpdateMode() As DataSourceUpdateMode Implements IBusinessBindable.DataSourceUpdateMode
+	Public Property DataSourceUpdateMode() As DataSourceUpdateMode Implements IBusinessBindable.BindingUpdateMode
 		Get
 			Return _BindingUpdateMode
 		End Get
@@ -34,7 +34,7 @@ Public Class MemoEdit
 		End Set
 	End Property
 
-	Public Property BindingEditable As Boolean Implements IBusinessBindable.Editable
+	Public Property BindingEditable As Boolean Implements IBusinessBindable.BindingEditable
 		Get
 			' Editable maps to Enabled, so a non-editable memo is disabled rather than
 			' read-only.
@@ -45,7 +45,7 @@ Public Class MemoEdit
 		End Set
 	End Property
 
-	<Browsable(False)> Public Property BindingField As String = "" Implements IBusinessBindable.Field
+	<Browsable(False)> Public Property BindingField As String = "" Implements IBusinessBindable.BindingField
 
 	<Browsable(False)> _
 	Public Property BusinessObject() As BusinessLayerBase Implements IBusinessBindable.BusinessObject
@@ -77,16 +77,16 @@ Public Class MemoEdit
 	''' <summary>
 	''' By default, bound data goes through the control's Text property.
 	''' </summary>
-	<Browsable(False)> Public Property BindingProperty As String = "Text" Implements IBusinessBindable.Property
+	<Browsable(False)> Public Property BindingProperty As String = "Text" Implements IBusinessBindable.BindingProperty
 
 	<DefaultValue(False)> _
 	<Category("StrataFrame: Framework")> _
 	<Editor("VelmeNex.StrataFrame.Extensibility.BindingPropertyEditor, VelmeNex StrataFrame Extensibility, Version=1.7.0.0, Culture=neutral, PublicKeyToken=99fe9917f71608a7", GetType(System.Drawing.Design.UITypeEditor))> _
 	<Description("The property on this control to which the data is bound.")> _
-	Public Property IgnoreManageUIReadOnlyState() As Boolean
+	Public Property IgnoreManageUIReadOnlyState() As Boolean Implements IBusinessBindable.IgnoreManageUIReadOnlyState
 
 	<Browsable(False)> _
-	Public Property BindingFormat As String = "" Implements IBusinessBindable.Format
+	Public Property BindingFormat As String = "" Implements IBusinessBindable.BindingFormat
 #End Region
 
 #Region " ShouldSerialize Functions "

@@ -17,7 +17,7 @@ Public Class MemoExEdit
 	''' Hidden from the property grid, but still serialized when it is not OnPropertyChanged.
 	''' </summary>
 	<Browsable(False)> _
-	Public Property ControlSourceUpdateMode As ControlUpdateMode
+	Public Property ControlSourceUpdateMode As ControlUpdateMode Implements IBusinessBindable.ControlSourceUpdateMode
 		Get
 			Return _ControlSourceUpdateMode
 		End Get
@@ -28,7 +28,7 @@ Public Class MemoExEdit
 
 	<Category("StrataFrame: Framework")> _
 	<Description("Determines how the data source will be updated from the interaction with the control.")> _
-	Public Property DataSourceUpdateMode() As DataSourceUpdateMode Implements IBusinessBindable.DataSourceUpdateMode
+	Public Property DataSourceUpdateMode() As DataSourceUpdateMode Implements IBusinessBindable.BindingUpdateMode
 		Get
 			Return _BindingUpdateMode
 		End Get
@@ -37,7 +37,7 @@ Public Class MemoExEdit
 		End Set
 	End Property
 
-	Public Property BindingEditable As Boolean Implements IBusinessBindable.Editable
+	Public Property BindingEditable As Boolean Implements IBusinessBindable.BindingEditable
 		Get
 			Return Me.Enabled
 		End Get
@@ -46,7 +46,7 @@ Public Class MemoExEdit
 		End Set
 	End Property
 
-	<Browsable(False)> Public Property BindingField As String = "" Implements IBusinessBindable.Field
+	<Browsable(False)> Public Property BindingField As String = "" Implements IBusinessBindable.BindingField
 
 	<Browsable(False)> _
 	Public Property BusinessObject() As BusinessLayerBase Implements IBusinessBindable.BusinessObject
@@ -75,7 +75,7 @@ Public Class MemoExEdit
 		End Set
 	End Property
 
-	<Browsable(False)> Public Property BindingProperty As String = "Text" Implements IBusinessBindable.Property
+	<Browsable(False)> Public Property BindingProperty As String = "Text" Implements IBusinessBindable.BindingProperty
 
 	''' <summary>
 	''' With DefaultValue False, the designer writes this property only when it is True.
@@ -84,10 +84,10 @@ Public Class MemoExEdit
 	<Category("StrataFrame: Framework")> _
 	<Editor("VelmeNex.StrataFrame.Extensibility.BindingPropertyEditor, VelmeNex StrataFrame Extensibility, Version=1.7.0.0, Culture=neutral, PublicKeyToken=99fe9917f71608a7", GetType(System.Drawing.Design.UITypeEditor))> _
 	<Description("The property on this control to which the data is bound.")> _
-	Public Property IgnoreManageUIReadOnlyState() As Boolean
+	Public Property IgnoreManageUIReadOnlyState() As Boolean Implements IBusinessBindable.IgnoreManageUIReadOnlyState
 
 	<Browsable(False)> _
-	Public Property BindingFormat As String = "" Implements IBusinessBindable.Format
+	Public Property BindingFormat As String = "" Implements IBusinessBindable.BindingFormat
 #End Region
 
 #Region " ShouldSerialize Functions "

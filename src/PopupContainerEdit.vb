@@ -32,7 +32,7 @@ Public Class PopupContainerEdit
 
   <Category("StrataFrame: Framework"),
   Description("Determines how the data source will be updated from the interaction with the control.")>
-  Public Property DataSourceUpdateMode() As DataSourceUpdateMode
+  Public Property DataSourceUpdateMode() As DataSourceUpdateMode Implements IBusinessBindable.BindingUpdateMode
     Get
       Return _BindingUpdateMode
     End Get
@@ -88,7 +88,7 @@ Public Class PopupContainerEdit
   Editor("VelmeNex.StrataFrame.Extensibility.BindingPropertyEditor, VelmeNex StrataFrame Extensibility, Version=1.7.0.0, Culture=neutral, PublicKeyToken=99fe9917f71608a7", GetType(System.Drawing.Design.UITypeEditor)),
   DefaultValue(False),
   Description("The property on this control to which the data is bound.")>
-  Public Property IgnoreManageUIReadOnlyState() As Boolean
+  Public Property IgnoreManageUIReadOnlyState() As Boolean Implements IBusinessBindable.IgnoreManageUIReadOnlyState
     Get
       Return _IgnoreManageUIReadOnlyState
     End Get

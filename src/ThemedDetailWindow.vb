@@ -31,7 +31,7 @@ Public Class ThemedDetailWindow
         Me.AddHandlers()
     End Sub
 
-    Public ReadOnly Property IgnoreChildren() As Boolean
+    Public ReadOnly Property IgnoreChildren() As Boolean Implements ISupportLookAndFeel.IgnoreChildren
         Get
             Return True
         End Get

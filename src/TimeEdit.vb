@@ -66,7 +66,7 @@ Public Class TimeEdit
     ''' <value>DataSourceUpdateMode</value>
     ''' -----------------------------------------------------------------------------
     <Category("StrataFrame: Framework"), Description("Determines how the data source will be updated from the interaction with the control.")> _
-    Public Property DataSourceUpdateMode() As DataSourceUpdateMode
+    Public Property DataSourceUpdateMode() As DataSourceUpdateMode Implements IBusinessBindable.BindingUpdateMode
         Get
             ' Backed by _BindingUpdateMode, whose serialization is handled by
             ' ShouldSerializeBindingUpdateMode and ResetBindingUpdateMode.
@@ -229,7 +229,7 @@ Public Class TimeEdit
     ''' <summary>
     ''' Setting this to False makes the next read of BusinessObject run the defaulting again.
     ''' </summary>
-    Public Property BusinessObjectEvaluated() As Boolean Implements IInitializeBusinessObject.ReadWriteBusinessObjectEvaluated
+    Public Property BusinessObjectEvaluated() As Boolean Implements IInitializeBusinessObject.BusinessObjectEvaluated
         Get
             Return _BusinessObjectEvaluated
         End Get
