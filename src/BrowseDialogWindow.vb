@@ -696,11 +696,11 @@ Public Class BrowseDialogWindow : Inherits StandardForm
 			ElseIf CurrentControl.GetType Is GetType(ComboBox) Then
 				Dim SearchCombo As ComboBox = CType(CurrentControl, ComboBox)
 				Width = 0
-				' Combo width is the widest displayed entry plus 40. This needs the
-				' DataSource to be a DataTable holding the DisplayMember column.
+				' Combo width is the widest Description entry plus 40. This needs the
+				' DataSource to be a DataTable with a Description column.
 				For RowIdx = 0 To CType(SearchCombo.DataSource, DataTable).Rows.Count - 1
 					CurrentDataRow = CType(SearchCombo.DataSource, DataTable).Rows(RowIdx)
-					FontSize = ControlG.MeasureString(CStr(CurrentDataRow.Item(SearchCombo.DisplayMember)), SearchCombo.Font)
+					FontSize = ControlG.MeasureString(CStr(CurrentDataRow.Item("Description")), SearchCombo.Font)
 					If FontSize.Width > Width Then Width = CInt(FontSize.Width)
 				Next
 				Width += 40

@@ -104,7 +104,7 @@ Namespace Global.VelmeNex.StrataFrame.Tools
                 If SortDirection = SortOrder.Descending Then Items.Reverse()
             End If
 
-            Table.Columns.Add("Display", GetType(String))
+            Table.Columns.Add("Description", GetType(String))
             ' A DataColumn would store an enum as its number, so enum values go in an Object column.
             Table.Columns.Add("Value", If(ValueType.IsEnum, GetType(Object), ValueType))
             If TopMostItem IsNot Nothing AndAlso Not TopMostItem.IsEmpty Then
@@ -114,7 +114,7 @@ Namespace Global.VelmeNex.StrataFrame.Tools
                 Table.Rows.Add(Item.Key, CastListValue(Item.Value, ValueType))
             Next
 
-            If ListControl IsNot Nothing Then ListControl.SetDataSource(Table, "Display", "Value")
+            If ListControl IsNot Nothing Then ListControl.SetDataSource(Table, "Description", "Value")
             Return Table
         End Function
 
