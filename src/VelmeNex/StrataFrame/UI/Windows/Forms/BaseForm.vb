@@ -204,17 +204,19 @@ Namespace Global.VelmeNex.StrataFrame.UI.Windows.Forms
 #Region " Form Load "
 
         ''' <summary>
-        ''' Raises Load, then initializes the registered objects, low InitializationPriority first
-        ''' (equal priorities in the order they registered): each gets RaiseParentFormLoadingEvent,
-        ''' then InitializeObject.
+        ''' Initializes the registered objects, low InitializationPriority first (equal priorities
+        ''' in the order they registered): each gets RaiseParentFormLoadingEvent, then
+        ''' InitializeObject. Then raises Load, so that records filled there show in lists that
+        ''' are already populated.
         ''' </summary>
         Protected Overrides Sub OnLoad(ByVal e As EventArgs)
+            If Not Me.DesignMode Then
+                For Each ObjectToInit As IInitOnFormLoad In _ObjectsToInitOnLoad.OrderBy(Function(Item) Item.InitializationPriority).ToArray()
+                    ObjectToInit.RaiseParentFormLoadingEvent()
+                    ObjectToInit.InitializeObject()
+                Next
+            End If
             MyBase.OnLoad(e)
-            If Me.DesignMode Then Exit Sub
-            For Each ObjectToInit As IInitOnFormLoad In _ObjectsToInitOnLoad.OrderBy(Function(Item) Item.InitializationPriority).ToArray()
-                ObjectToInit.RaiseParentFormLoadingEvent()
-                ObjectToInit.InitializeObject()
-            Next
         End Sub
 
 #End Region
