@@ -4,6 +4,7 @@ Imports DevExTextEdit = VelmeNex.StrataFrame.UI.Windows.Forms.DevEx.TextEdit
 Imports DevExCheckEdit = VelmeNex.StrataFrame.UI.Windows.Forms.DevEx.CheckEdit
 Imports DevExDateEdit = VelmeNex.StrataFrame.UI.Windows.Forms.DevEx.DateEdit
 Imports DevExComboBoxEdit = VelmeNex.StrataFrame.UI.Windows.Forms.DevEx.ComboBoxEdit
+Imports DevEx = VelmeNex.StrataFrame.UI.Windows.Forms.DevEx
 
 ''' <summary>
 ''' Business objects over SQLite, and the editors bound to them.
@@ -73,6 +74,41 @@ Public Class BusinessTests
         Assert.Equal("Jones, Robert", Fresh.Name)
         Assert.True(Fresh.Active)
         Assert.Equal(New Date(2021, 7, 1), Fresh.Since)
+    End Sub
+
+    <Theory>
+    <InlineData(GetType(DevEx.ButtonEdit), "Name")>
+    <InlineData(GetType(DevEx.HyperLinkEdit), "Name")>
+    <InlineData(GetType(DevEx.MRUEdit), "Name")>
+    <InlineData(GetType(DevEx.MemoEdit), "Name")>
+    <InlineData(GetType(DevEx.MemoExEdit), "Name")>
+    <InlineData(GetType(DevEx.PopupContainerEdit), "Name")>
+    <InlineData(GetType(DevEx.SearchLookUpEdit), "Name")>
+    <InlineData(GetType(DevEx.RadioGroup), "Name")>
+    <InlineData(GetType(DevEx.GroupControl), "Name")>
+    <InlineData(GetType(DevEx.SimpleButton), "Name")>
+    <InlineData(GetType(DevEx.SpinEdit), "CustomerType")>
+    <InlineData(GetType(DevEx.CalcEdit), "CustomerType")>
+    <InlineData(GetType(DevEx.TimeEdit), "Since")>
+    Public Sub EachBoundControlShowsFollowsAndWritesItsField(ByVal ControlType As Type, ByVal Field As String)
+        Dim BO As New CustomersBO
+        Dim Editor As Control = CType(Activator.CreateInstance(ControlType), Control)
+        Dim Bindable As IBusinessBindable = CType(Editor, IBusinessBindable)
+        Dim Bound As ComponentModel.PropertyDescriptor = ComponentModel.TypeDescriptor.GetProperties(Editor).Find(Bindable.BindingProperty, False)
+        Bindable.BusinessObject = BO
+        Bindable.BindingField = Field
+        _Form.Controls.Add(Editor)
+        Dim Shown As Func(Of String) = Function() Convert.ToString(Bound.GetValue(Editor))
+        _Form.Show()
+        BO.FillAll()
+        Assert.Equal(Convert.ToString(BO.Item(Field)), Shown())
+        Assert.False(Bindable.BindingEditable)
+        BO.MoveNext()
+        Assert.Equal(Convert.ToString(BO.Item(Field)), Shown())
+        BO.Edit()
+        Assert.True(Bindable.BindingEditable)
+        Bound.SetValue(Editor, Convert.ChangeType(BO.CurrentDataTable.Rows(2).Item(Field), If(Bound.PropertyType Is GetType(Object), GetType(String), Bound.PropertyType)))
+        Assert.Equal(Convert.ToString(BO.CurrentDataTable.Rows(2).Item(Field)), Convert.ToString(BO.Item(Field)))
     End Sub
 
     <Fact>

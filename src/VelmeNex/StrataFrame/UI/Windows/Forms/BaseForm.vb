@@ -161,7 +161,7 @@ Namespace Global.VelmeNex.StrataFrame.UI.Windows.Forms
         Public Overridable Function Save() As Boolean
             Dim Saved As Boolean = True
             For Each BusinessObject As BusinessLayer In Me.GetListOfSaveBOs()
-                If BusinessObject.IsDirty OrElse BusinessObject.EditingState <> BusinessEditingState.None Then
+                If BusinessObject.IsDirty Then
                     Saved = BusinessObject.Save() AndAlso Saved
                 End If
             Next
@@ -173,7 +173,7 @@ Namespace Global.VelmeNex.StrataFrame.UI.Windows.Forms
         ''' </summary>
         Public Overridable Sub Undo()
             For Each BusinessObject As BusinessLayer In Me.GetListOfUndoBOs()
-                If BusinessObject.IsDirty OrElse BusinessObject.EditingState <> BusinessEditingState.None Then
+                If BusinessObject.IsDirty Then
                     BusinessObject.Undo()
                 End If
             Next
