@@ -124,6 +124,23 @@ Public Class BusinessTests
     End Sub
 
     <Fact>
+    Public Sub UnsetBusinessObjectDefaultsToTheDesignedFormsPrimaryOnlyInDesignMode()
+        Using Surface As New ComponentModel.Design.DesignSurface(GetType(BaseForm))
+            Dim Host As ComponentModel.Design.IDesignerHost = CType(Surface.GetService(GetType(ComponentModel.Design.IDesignerHost)), ComponentModel.Design.IDesignerHost)
+            Dim Primary As New CustomersBO
+            Dim Own As BusinessLayerBase = New CustomersBO
+            Dim Unset As BusinessLayerBase = Nothing
+            CType(Host.RootComponent, BaseForm).PrimaryBusinessObject = Primary
+            BusinessBasics.DefaultBusinessObjectToFormPrimary(False, Unset, Host)
+            Assert.Null(Unset)
+            BusinessBasics.DefaultBusinessObjectToFormPrimary(True, Unset, Host)
+            Assert.Same(Primary, Unset)
+            BusinessBasics.DefaultBusinessObjectToFormPrimary(True, Own, Host)
+            Assert.NotSame(Primary, Own)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub IgnoreManageUIReadOnlyStateKeepsTheEditorEnabled()
         Dim BO As New CustomersBO
         Dim Name As DevExTextEdit = Bind(New DevExTextEdit With {.IgnoreManageUIReadOnlyState = True, .Enabled = False}, BO, "Name")
