@@ -85,7 +85,7 @@ Namespace Global.VelmeNex.StrataFrame.Tools
         End Function
 
         ''' <summary>
-        ''' Builds a table of the enum's items (columns Display and Value, of ValueType) and hands
+        ''' Builds a table of the enum's items (columns Description and Value, of ValueType) and hands
         ''' it to the list. Names in ItemsToOmit are left out; the displays are split at capitals
         ''' when SeparatePascalCase; the items are sorted by display unless SortDirection is None
         ''' (the enum's value order); a non-empty TopMostItem comes first.
