@@ -164,6 +164,7 @@ Namespace Global.VelmeNex.StrataFrame.Business
         Public Function MoveAbsolute(ByVal Index As Integer) As Boolean
             If Index < 0 OrElse Index >= Count Then Return False
             _CurrentRowIndex = Index
+            RefreshBoundControls()
             OnNavigated()
             Return True
         End Function
@@ -174,7 +175,7 @@ Namespace Global.VelmeNex.StrataFrame.Business
                 Case BusinessNavigationDirection.Prior : MovePrevious()
                 Case BusinessNavigationDirection.Next : MoveNext()
                 Case BusinessNavigationDirection.Last : MoveLast()
-                Case Else : OnNavigated()
+                Case Else : RefreshBoundControls() : OnNavigated()
             End Select
         End Sub
 
@@ -271,10 +272,10 @@ Namespace Global.VelmeNex.StrataFrame.Business
         Public Sub Delete()
             Dim Row As DataRow = CurrentRow
             If Row Is Nothing Then Exit Sub
-            If Row.RowState = DataRowState.Added Then
-                Row.Delete()
-            Else
-                Row.Delete()
+            ' A record that was never saved is gone once deleted; any other is deleted from the
+            ' database too.
+            Row.Delete()
+            If Row.RowState = DataRowState.Deleted Then
                 DataLayer.SaveRow(DataSourceKey, TableSchema, TableName, PrimaryKeyField, Row)
                 Row.AcceptChanges()
             End If

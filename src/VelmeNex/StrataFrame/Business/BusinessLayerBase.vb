@@ -88,7 +88,6 @@ Namespace Global.VelmeNex.StrataFrame.Business
         End Sub
 
         Protected Sub OnNavigated()
-            RefreshBoundControls()
             RaiseEvent Navigated(New NavigatedEventArgs(Me, CurrentRowIndex))
         End Sub
 
@@ -134,14 +133,11 @@ Namespace Global.VelmeNex.StrataFrame.Business
         ''' </summary>
         Private Sub HookWriteBack(ByVal BoundControl As IBusinessBindable, ByVal BoundWinControl As Control)
             Dim Events As EventDescriptorCollection = TypeDescriptor.GetEvents(BoundWinControl)
+            Dim Changed As EventDescriptor = If(Events.Find(BoundControl.BindingProperty & "Changed", False), Events.Find("EditValueChanged", False))
             Dim Handler As New EventHandler(Sub(sender As Object, e As EventArgs) WriteBack(BoundControl, BoundWinControl))
             Select Case BoundControl.BindingUpdateMode
                 Case DataSourceUpdateMode.OnPropertyChanged
-                    If Events.Find(BoundControl.BindingProperty & "Changed", False) IsNot Nothing Then
-                        Events.Find(BoundControl.BindingProperty & "Changed", False).AddEventHandler(BoundWinControl, Handler)
-                    ElseIf Events.Find("EditValueChanged", False) IsNot Nothing Then
-                        Events.Find("EditValueChanged", False).AddEventHandler(BoundWinControl, Handler)
-                    End If
+                    If Changed IsNot Nothing Then Changed.AddEventHandler(BoundWinControl, Handler)
                 Case DataSourceUpdateMode.OnValidation
                     AddHandler BoundWinControl.Validated, Handler
             End Select
