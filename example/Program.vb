@@ -130,8 +130,8 @@ Public Class CustomersForm
         Me.PrimaryBusinessObject = _Customers
 
         Browse.SearchFields.Add(New Framework.SearchFieldItem With {.FieldName = "Name", .FieldLabelText = "Name:"})
-        Browse.SearchFields.Add(New Framework.SearchFieldItem With {.FieldName = "CustomerType", .FieldLabelText = "Type:", .EnumType = GetType(CustomerTypes).FullName, .TopMostText = "(Any)"})
-        Browse.SearchFields.Add(New Framework.SearchFieldItem With {.FieldName = "Since", .FieldLabelText = "Since:"})
+        Browse.SearchFields.Add(New Framework.SearchFieldItem With {.FieldName = "CustomerType", .FieldLabelText = "Type:", .EnumType = GetType(CustomerTypes).FullName, .TopMostText = "(Any)", .DefaultSearchStyle = BrowseDialogAllSearchTypes.Equals})
+        Browse.SearchFields.Add(New Framework.SearchFieldItem With {.FieldName = "Since", .FieldLabelText = "Since:", .DefaultSearchStyle = BrowseDialogAllSearchTypes.GreaterThanOrEqualTo})
         Browse.BrowseResultsLayout.DisplayFieldNames.AddRange({"Name", "Since"})
         Browse.BrowseResultsLayout.BrowseColumns.Add(New Framework.BrowseColumnItem With {.ColumnHeaderText = "Name", .FormatString = "{0}"})
         Browse.BrowseResultsLayout.BrowseColumns.Add(New Framework.BrowseColumnItem With {.ColumnHeaderText = "Since", .FormatString = "{1:d}"})

@@ -1103,7 +1103,7 @@ Public Class BrowseDialogWindow : Inherits StandardForm
 			Dim DateCombo As DateTimePicker = CType(CurrentControl, DateTimePicker)
 			' An unchecked picker adds no criterion.
 			__HasData = DateCombo.Checked
-			If __HasData Then _CurrentValue = DateCombo.Value
+			If __HasData Then _CurrentValue = DateCombo.Value.Date
 			DateCombo = Nothing
 		End If
 

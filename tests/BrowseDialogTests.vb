@@ -171,6 +171,7 @@ Public Class BrowseDialogTests
     <InlineData("CustomerId", BrowseDialogAllSearchTypes.LessThan, "2", "Smith, Anna")>
     <InlineData("CustomerId", BrowseDialogAllSearchTypes.LessThanOrEqualTo, "2", "Jones, Bob|Smith, Anna")>
     <InlineData("Since", BrowseDialogAllSearchTypes.GreaterThan, "2021-01-01", "Brown, Dana|Jones, Bob")>
+    <InlineData("Since", BrowseDialogAllSearchTypes.Equals, "2020-01-15 14:30", "Smith, Anna")>
     Public Sub EachSearchTypeAddsItsCriterion(ByVal FieldName As String, ByVal SearchType As BrowseDialogAllSearchTypes, ByVal Value As String, ByVal Expected As String)
         Using Connection = TestDatabase.Open()
             Dim Dialog As BrowseDialog = NewDialog(New CustomersBO)
@@ -241,7 +242,11 @@ Public Class BrowseDialogTests
             Dim Dialog As BrowseDialog = NewDialog(New CustomersBO)
             Dialog.SearchFields.Add(New SearchFieldItem With {.FieldName = "CustomerId", .FieldLabelText = "Id:"})
             Using Window As BrowseDialogWindow = Shown(Dialog)
-                SelectFields(Window, Sub(List, Selection) List.SetItemChecked(0, False))
+                SelectFields(Window, Sub(List, Selection)
+                                         Dim Reset As Control = Find(Selection, "cmdResetFields")
+                                         Assert.True(Selection.Parent.Bounds.Contains(Reset.RectangleToScreen(Reset.ClientRectangle)), "Reset lies outside the drop-down")
+                                         List.SetItemChecked(0, False)
+                                     End Sub)
 
                 Assert.Equal("Type:", Find(Window, "lbl0").Text)
                 Assert.Equal("Id:", Find(Window, "lbl1").Text)

@@ -200,6 +200,7 @@ Namespace DevExpress.XtraBars
 		Protected Overrides Function CreateToolItem() As ToolStripItem
 			If ButtonStyle <> BarButtonStyle.DropDown OrElse DropDownControl Is Nothing Then Return MyBase.CreateToolItem()
 			Dim button As New ToolStripSplitButton() With {.DropDown = DropDownControl.DropDown}
+			AddHandler button.DropDownOpening, Sub(s, e) DropDownControl.MoveIntoDropDown()
 			AddHandler button.ButtonClick, Sub(s, e) PerformItemClick()
 			Return button
 		End Function
@@ -432,20 +433,29 @@ Namespace DevExpress.XtraBars
 
 		Public Property Manager As BarManager
 
-		' The drop-down hosting this container, made on first use (the container moves into it).
+		' The drop-down hosting this container, made on first use.
 		Friend ReadOnly Property DropDown As ToolStripDropDown
 			Get
 				If _DropDown Is Nothing Then
-					If Parent IsNot Nothing Then Parent.Controls.Remove(Me)
-					Visible = True
 					_DropDown = New ToolStripDropDown()
-					_DropDown.Items.Add(New ToolStripControlHost(Me) With {.AutoSize = False, .Size = Size, .Margin = Padding.Empty})
 					AddHandler _DropDown.Opening, Sub(s, e) RaiseEvent Popup(Me, EventArgs.Empty)
 					AddHandler _DropDown.Closed, Sub(s, e) RaiseEvent CloseUp(Me, EventArgs.Empty)
 				End If
 				Return _DropDown
 			End Get
 		End Property
+
+		' Moves the container into its drop-down as it first opens: until then it stays on its form and is
+		' scaled with it, and in the drop-down it keeps the form's font and the size it was scaled to.
+		Friend Sub MoveIntoDropDown()
+			If DropDown.Items.Count > 0 Then Return
+			If Parent IsNot Nothing Then
+				Font = Parent.Font
+				Parent.Controls.Remove(Me)
+			End If
+			Visible = True
+			DropDown.Items.Add(New ToolStripControlHost(Me) With {.AutoSize = False, .Size = Size, .Margin = Padding.Empty})
+		End Sub
 	End Class
 
 End Namespace
