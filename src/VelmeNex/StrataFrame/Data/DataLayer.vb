@@ -56,17 +56,6 @@ Namespace Global.VelmeNex.StrataFrame.Data
         End Function
 
         ''' <summary>
-        ''' Fills a new table with the rows the command returns.
-        ''' </summary>
-        Public Shared Function ExecuteDataTable(ByVal Command As DbCommand) As DataTable
-            Dim Table As New DataTable
-            Using Reader As DbDataReader = Command.ExecuteReader()
-                Table.Load(Reader)
-            End Using
-            Return Table
-        End Function
-
-        ''' <summary>
         ''' Builds the SELECT that the query describes, its values as parameters.
         ''' </summary>
         Public Shared Function BuildSelectCommand(ByVal DataSourceKey As String, ByVal Query As QueryInformation) As DbCommand
