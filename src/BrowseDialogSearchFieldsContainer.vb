@@ -17,6 +17,7 @@ Public Class BrowseDialogSearchFieldsContainer
 
 
     Public Sub New(ByVal BrowseForm As BrowseDialogWindow)
+        Me.InitializeComponent()
 
         Me.pnlContent = New DevExpress.XtraEditors.PanelControl
         Me.pnlContent.AutoScroll = True

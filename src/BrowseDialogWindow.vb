@@ -746,6 +746,7 @@ Public Class BrowseDialogWindow : Inherits StandardForm
 			' column.
 			CurrentLabel.Width = Width + 1
 		Next
+		G.Dispose()
 	End Sub
 
 
@@ -931,9 +932,12 @@ Public Class BrowseDialogWindow : Inherits StandardForm
 
 	Friend Sub ExecuteSearch()
 		MyWaitWindow.ShowWaitWindow()
-		Search()
-		LoadBrowseResults()
-		MyWaitWindow.HideWaitWindow()
+		Try
+			Search()
+			LoadBrowseResults()
+		Finally
+			MyWaitWindow.HideWaitWindow()
+		End Try
 		If _LastFocusObject IsNot Nothing Then _LastFocusObject.Focus()
 	End Sub
 
@@ -976,7 +980,7 @@ Public Class BrowseDialogWindow : Inherits StandardForm
 		' be disposed.
 		cmdCancel.Focus()
 
-		For Each CurrentControl As Control In tscSearchFields.FieldPanel.Controls
+		For Each CurrentControl As Control In New ArrayList(tscSearchFields.FieldPanel.Controls)
 			Try
 				CurrentControl.Dispose()
 			Catch ex As Exception
@@ -1026,10 +1030,9 @@ Public Class BrowseDialogWindow : Inherits StandardForm
 			' BuildWhereElement reads it back, so the two calls must stay adjacent and in this
 			' order for the same index.
 			If HasData(_Controls.Item(Idx)) Then
-				' The control index is used as the index into _AdjustedSearchFields. Controls
-				' exist only for visible fields, so the two line up only while every visible
-				' field comes before every hidden one in that collection.
-				NewClause.Add(BuildWhereElement(Idx))
+				' Controls exist only for visible fields, so the control's Tag, not its index,
+				' gives the index into _AdjustedSearchFields.
+				NewClause.Add(BuildWhereElement(CInt(_Controls.Item(Idx).Tag)))
 			End If
 		Next
 

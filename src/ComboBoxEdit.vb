@@ -191,10 +191,10 @@ Partial Public Class ComboBoxEdit
     Public Overloads Property SelectedValue() As Object
         Get
             ' SelectedIndex belongs to Properties.Items but is used here as an index into
-            ' _Items. Both lists must hold the same items in the same order, which
-            ' PushDataSourceItemsToComboDisplay keeps by rebuilding the display list from
-            ' _Items.
-            If SelectedIndex >= 0 Then
+            ' _Items. Both lists hold the same items in the same order when
+            ' PushDataSourceItemsToComboDisplay rebuilt the display list from _Items; an entry
+            ' added only to Properties.Items has no value.
+            If SelectedIndex >= 0 AndAlso SelectedIndex < Me._Items.Count Then
                 Return Me._Items(SelectedIndex).Value
             Else
                 Return Nothing

@@ -147,14 +147,14 @@ Public Class EnhancedList
 #End Region
 #Region " Methods "
 #Region " Serialization "
-    Private Function ShouldSerializePopulateOnFormLoad() As Boolean
+    Private Function ShouldSerializePopulateOnLoad() As Boolean
         If Me.PopulateOnLoad = PopulateOnLoadOptions.Requery Then
             Return False
         Else
             Return True
         End If
     End Function
-    Private Sub ResetPopulateOnFormLoad()
+    Private Sub ResetPopulateOnLoad()
         Me.PopulateOnLoad = PopulateOnLoadOptions.Requery
     End Sub
 
@@ -244,8 +244,8 @@ Public Class EnhancedList
     End Sub
 
     ''' <summary>
-    ''' When focus lands on a group row, focus is pushed on to the row after it, so selection
-    ''' normally rests on a data row. MoveNext changes the focus again, which raises this
+    ''' When focus lands on a group row, focus is pushed on to the row beyond it, so selection
+    ''' normally rests on a data row. The move changes the focus again, which raises this
     ''' handler a second time for that row.
     ''' </summary>
     Private Sub HandleFocusedRowChanged( _
@@ -264,9 +264,15 @@ Public Class EnhancedList
             End If
 
             View.MakeRowVisible(e.FocusedRowHandle, True)
-            ' With AutoExpandGroups False the group stays collapsed, so the next visible row
-            ' can be another group row.
-            View.MoveNext()
+            ' Focus moves on in the direction it came from. A group left collapsed, with
+            ' AutoExpandGroups False, keeps the focus.
+            If View.GetRowExpanded(e.FocusedRowHandle) Then
+                If View.GetVisibleIndex(e.PrevFocusedRowHandle) > View.GetVisibleIndex(e.FocusedRowHandle) Then
+                    View.MovePrev()
+                Else
+                    View.MoveNext()
+                End If
+            End If
         End If
 
         RaiseSelectedRowChangedEvent()
@@ -438,23 +444,25 @@ Public Class EnhancedList
         Me._Conditions.Clear()
         GridView.FormatConditions.Clear()
 
-        If Not Me._PopulationDataSourceSettings Is Nothing Then
-            bo = GetFilledBusinessObject(Parameters)
-            For Index = 0 To bo.Count - 1
-                bo.MoveAbsolute(Index)
-                ds.Rows.Add(CreateDataRow(ds, bo))
-            Next
+        Try
+            If Not Me._PopulationDataSourceSettings Is Nothing Then
+                bo = GetFilledBusinessObject(Parameters)
+                For Index = 0 To bo.Count - 1
+                    bo.MoveAbsolute(Index)
+                    ds.Rows.Add(CreateDataRow(ds, bo))
+                Next
 
-            ' Image and grouping columns are added only after binding, and only when some row
-            ' asked for them.
-            Me.DataSource = ds
+                ' Image and grouping columns are added only after binding, and only when some row
+                ' asked for them.
+                Me.DataSource = ds
 
-            If Me._AddImageColumn Then AddImageColumn()
-        End If
-
-        GridView.EndDataUpdate()
-        Me.EndUpdate()
-        Me.ResumeLayout()
+                If Me._AddImageColumn Then AddImageColumn()
+            End If
+        Finally
+            GridView.EndDataUpdate()
+            Me.EndUpdate()
+            Me.ResumeLayout()
+        End Try
 
         ' AfterRequery is raised even when no settings were configured and nothing was bound.
         RaiseAfterRequeryEvent()

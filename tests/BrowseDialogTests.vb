@@ -203,6 +203,22 @@ Public Class BrowseDialogTests
     End Sub
 
     <Fact>
+    Public Sub AHiddenFieldLeavesEachCriterionOnItsFieldAndABadNumberClosesTheWaitWindow()
+        Using Connection = TestDatabase.Open()
+            Dim Dialog As BrowseDialog = NewDialog(New CustomersBO)
+            Dialog.SearchFields(0).Visible = False
+            Dialog.SearchFields.Add(New SearchFieldItem With {.FieldName = "CustomerId", .FieldLabelText = "Id:"})
+            Using Window As BrowseDialogWindow = Shown(Dialog)
+                Fill(Window, 1, CInt(CustomerTypes.Government).ToString)
+                Assert.Equal("Smithers, Carl", Search(Window))
+                Fill(Window, 2, "x")
+                Assert.Throws(Of FormatException)(Sub() Search(Window))
+                Assert.Empty(Window.OwnedForms)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub CancelLeavesTheBusinessObjectAlone()
         Using Connection = TestDatabase.Open()
             Dim Customers As New CustomersBO

@@ -40,6 +40,14 @@ Public Class ListTests
             Assert.Equal(20, Combo.SelectedValue)
             Combo.SelectedValue = 10
             Assert.Equal("Red", Combo.Text)
+            Combo.Items.Insert(0, New ComboBoxItem("(None)", Nothing))
+            Assert.True(Combo.Items.ContainsValue(20))
+            Assert.Equal(2, Combo.Items.IndexOfValue(20))
+
+            Combo.DataSource = Nothing
+            Combo.Properties.Items.Add("Green")
+            Combo.SelectedIndex = 0
+            Assert.Null(Combo.SelectedValue)
         End Using
     End Sub
 
@@ -142,6 +150,13 @@ Public Class ListTests
             List.InternalGridView.FocusedRowHandle = 1
             Assert.Equal(4, CInt(List.SelectedItemValue))
             Assert.True(RowChanges > Before)
+            List.InternalGridView.FocusedRowHandle = -2
+            Assert.Equal(1, CInt(List.SelectedItemValue))
+
+            List.AutoExpandGroups = False
+            List.InternalGridView.OptionsBehavior.AutoExpandAllGroups = False
+            List.Requery()
+            Assert.Equal(-1, List.InternalGridView.FocusedRowHandle)
         End Using
     End Sub
 
@@ -155,6 +170,12 @@ Public Class ListTests
                 Dim Raised As UIException = Assert.Throws(Of UIException)(Populate)
                 Assert.Contains("No.Such.Type", Raised.InnerException.Message)
             Next
+
+            List.InternalGridView.Columns.Add(New DevExpress.XtraGrid.Columns.GridColumn With {.Caption = "Customer", .VisibleIndex = 0})
+            List.PopulationDataSourceSettings = New ListViewPopulationSettings With {.BusinessObjectType = GetType(CustomersBO).FullName, .MethodToExecute = "FillByType;System.Int32", .ValueMember = "CustomerId"}
+            List.PopulationDataSourceSettings.DisplayFieldNames.Add("Name")
+            List.Requery(CInt(CustomerTypes.Government))
+            Assert.Equal(1, List.Controls.OfType(Of DataGridView).Single.Rows.Count)
         End Using
     End Sub
 

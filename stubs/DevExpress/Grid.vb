@@ -428,6 +428,20 @@ Namespace DevExpress.XtraGrid.Views.Grid
 			If i >= 0 AndAlso i < _Visual.Count - 1 Then SetFocus(_Visual(i + 1))
 		End Sub
 
+		Public Sub MovePrev()
+			Dim i As Integer = _Visual.IndexOf(_Focused)
+			If i > 0 Then SetFocus(_Visual(i - 1))
+		End Sub
+
+		' The row's position among the shown rows, -1 when it is not shown.
+		Public Function GetVisibleIndex(rowHandle As Integer) As Integer
+			Return _Visual.IndexOf(rowHandle)
+		End Function
+
+		Public Function GetRowExpanded(rowHandle As Integer) As Boolean
+			Return IsGroupRow(rowHandle) AndAlso -rowHandle <= _Groups.Count AndAlso IsExpanded(_Groups(-rowHandle - 1))
+		End Function
+
 		Public Sub MakeRowVisible(rowHandle As Integer, invalidate As Boolean)
 			Dim i As Integer = _Visual.IndexOf(rowHandle)
 			Try

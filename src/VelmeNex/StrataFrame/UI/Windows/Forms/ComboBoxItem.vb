@@ -110,9 +110,9 @@ Public Class ComboBoxItemCollection
         'Find the item based on its value.
         For i As Integer = 0 To MyBase.InnerList.Count - 1
             ' Each stored item's Value.Equals is called with the argument, so the types must match
-            ' exactly: a boxed Integer 1 does not equal a Long 1. With duplicate values, the
-            ' lowest index wins.
-            If DirectCast(MyBase.InnerList(i), ComboBoxItem).Value.Equals(Value) Then
+            ' exactly: a boxed Integer 1 does not equal a Long 1. A Nothing value matches only
+            ' Nothing. With duplicate values, the lowest index wins.
+            If Object.Equals(DirectCast(MyBase.InnerList(i), ComboBoxItem).Value, Value) Then
                 Return i
             End If
         Next i
@@ -183,7 +183,7 @@ Public Class ComboBoxItemCollection
         'Check each item until we find the matching one
         For Each cbItem As ComboBoxItem In MyBase.InnerList
             ' The same type-exact comparison as IndexOfValue.
-            bReturn = cbItem.Value.Equals(Value)
+            bReturn = Object.Equals(cbItem.Value, Value)
             If bReturn Then
                 Exit For
             End If
