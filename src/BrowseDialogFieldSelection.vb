@@ -22,7 +22,7 @@ Public Class BrowseDialogFieldSelection
 
     <System.ComponentModel.DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Hidden)> _
     <System.ComponentModel.Browsable(False)> _
-    Public ReadOnly Property AdjsutedSearchFields() As SearchFieldCollection
+    Public ReadOnly Property AdjustedSearchFields() As SearchFieldCollection
         Get
             Return _AdjustedSearchFields
         End Get
@@ -134,10 +134,10 @@ Public Class BrowseDialogFieldSelection
     ''' </summary>
     Friend Sub RebuildAdjustedSearchFields()
         Dim i As Integer = 0
-        Dim lc As Integer = 0
+        Dim Pass As Integer = 0
 
         _AdjustedSearchFields.Clear()
-        For lc = 0 To 1
+        For Pass = 0 To 1
             'first event cycle capture visible fields
             'Second event cycle capture hidden fields.
             For i = 0 To _FieldNames.Count - 1
@@ -146,8 +146,8 @@ Public Class BrowseDialogFieldSelection
                 Dim sfi As SearchFieldItem = _OriginalSearchFields.Item(_FieldNames(i))
                 Dim asfi As SearchFieldItem = sfi.Clone
                 asfi.Visible = (item.CheckState = CheckState.Checked)
-                If (lc = 0 AndAlso asfi.Visible = True) _
-                 OrElse (lc = 1 AndAlso asfi.Visible = False) Then
+                If (Pass = 0 AndAlso asfi.Visible = True) _
+                 OrElse (Pass = 1 AndAlso asfi.Visible = False) Then
                     _AdjustedSearchFields.Add(asfi)
                 End If
             Next

@@ -145,7 +145,7 @@ Public Class BrowseDialogWindow : Inherits StandardForm
 	End Sub
 
 	Private Sub CreateAdjustedSearchFieldsCollection()
-		Dim SaveFieldsArray() As String = BrowseRegistry.ReadStringArray("SearchFields", New String() {})
+		Dim SaveFieldsArray() As String = BrowseRegistry.ReadStringArray(ControlConstants.REG_Browse_SearchFields, New String() {})
 
 		_AdjustedSearchFields.Clear()
 		' With nothing saved, the configured fields are used as they are, keeping their own
@@ -395,16 +395,16 @@ Public Class BrowseDialogWindow : Inherits StandardForm
 			' between showing and hiding. The check box CheckedChanged handler provides that.
 			If ShowOptions Then
 				' The option combo takes the field's old position and the field moves right
-				' 110 pixels: the combo width of 100 plus the 10 pixel spacer.
+				' by the combo width plus the spacer.
 				' Stretch-anchored fields shrink by the same amount to keep their right edge.
-				CurrentControl.Left += 110
+				CurrentControl.Left += _ComboWidth + _Spacer
 				If CurrentControl.Anchor = (AnchorStyles.Top Or AnchorStyles.Left Or AnchorStyles.Right) Then
-					CurrentControl.Width -= 110
+					CurrentControl.Width -= _ComboWidth + _Spacer
 				End If
 			Else
-				CurrentControl.Left -= 110
+				CurrentControl.Left -= _ComboWidth + _Spacer
 				If CurrentControl.Anchor = (AnchorStyles.Top Or AnchorStyles.Left Or AnchorStyles.Right) Then
-					CurrentControl.Width += 110
+					CurrentControl.Width += _ComboWidth + _Spacer
 				End If
 			End If
 		Next
@@ -472,8 +472,8 @@ Public Class BrowseDialogWindow : Inherits StandardForm
 
 			' Saved splitter positions win over the layout defaults. SaveFormLayout writes
 			' them on close.
-			MainSplit.SplitterPosition = BrowseRegistry.ReadInt32("SideSplitterDistance", .SideSplitterDistance)
-			LeftSplit.SplitterPosition = BrowseRegistry.ReadInt32("LeftSplitterDistance", .LeftSplitterDistance)
+			MainSplit.SplitterPosition = BrowseRegistry.ReadInt32(ControlConstants.REG_Browse_SideSplitterDistance, .SideSplitterDistance)
+			LeftSplit.SplitterPosition = BrowseRegistry.ReadInt32(ControlConstants.REG_Browse_LeftSplitterDistance, .LeftSplitterDistance)
 		End With
 	End Sub
 
@@ -684,15 +684,14 @@ Public Class BrowseDialogWindow : Inherits StandardForm
 			AnchorControl = True
 
 			If CurrentControl.GetType Is GetType(MaskedTextbox) Then
-				Dim MaskedCombo As MaskedTextbox = CType(CurrentControl, MaskedTextbox)
+				Dim MaskedText As MaskedTextbox = CType(CurrentControl, MaskedTextbox)
 				' A masked field is sized to its mask text plus 20 and is not stretched. An
 				' empty mask keeps the stretch width.
-				If MaskedCombo.Mask.Trim.Length > 0 Then
-					FontSize = ControlG.MeasureString(MaskedCombo.Mask, MaskedCombo.Font)
+				If MaskedText.Mask.Trim.Length > 0 Then
+					FontSize = ControlG.MeasureString(MaskedText.Mask, MaskedText.Font)
 					Width = Convert.ToInt32(FontSize.Width + 20)
 					AnchorControl = False
 				End If
-				MaskedCombo = Nothing
 			ElseIf CurrentControl.GetType Is GetType(ComboBox) Then
 				Dim SearchCombo As ComboBox = CType(CurrentControl, ComboBox)
 				Width = 0
@@ -705,7 +704,6 @@ Public Class BrowseDialogWindow : Inherits StandardForm
 				Next
 				Width += 40
 				AnchorControl = False
-				SearchCombo = Nothing
 			Else
 				' Any control that is neither a masked text box nor a combo is treated as a
 				' date picker. These are the only three kinds CreateAllSearchFieldControls
@@ -718,7 +716,6 @@ Public Class BrowseDialogWindow : Inherits StandardForm
 				Width += SystemInformation.VerticalScrollBarWidth
 				Width += CheckBoxRenderer.GetGlyphSize(ControlG, System.Windows.Forms.VisualStyles.CheckBoxState.UncheckedNormal).Width
 				AnchorControl = False
-				CO = Nothing
 			End If
 
 			CurrentControl.Width = Width
@@ -752,7 +749,7 @@ Public Class BrowseDialogWindow : Inherits StandardForm
 
 	Private Sub CreateAllSearchFieldControls()
 		Dim Idx As Int32, SF As SearchFieldItem
-		Dim FieldLabel As Label, TB As Control, AdvancedCombo As ComboBox, MaskedCombo As MaskedTextbox
+		Dim FieldLabel As Label, TB As Control, AdvancedCombo As ComboBox, MaskedText As MaskedTextbox
 		Dim EnumType As Type, DateCombo As DateTimePicker
 		Dim DateFormatTemplate As DateTimeFormatInfo = New CultureInfo("en-US", False).DateTimeFormat
 
@@ -781,21 +778,19 @@ Public Class BrowseDialogWindow : Inherits StandardForm
 					If SF.InitialValue.Length > 0 Then
 						' Combo initial values must parse as Integer. They are applied in the
 						' first Activated event, not here.
-						_InitialComboItems.Add(CType(TB, ComboBox), Integer.Parse(SF.InitialValue))
+						_InitialComboItems.Add(AdvancedCombo, Integer.Parse(SF.InitialValue))
 					End If
-					AdvancedCombo = Nothing
 					'' We have an enum type
 				Else
 					TB = New MaskedTextbox
-					MaskedCombo = CType(TB, MaskedTextbox)
-					MaskedCombo.Mask = SF.FieldMask
+					MaskedText = CType(TB, MaskedTextbox)
+					MaskedText.Mask = SF.FieldMask
 					' The text is returned without prompt and literal characters, and that raw
 					' text is what the search uses.
-					MaskedCombo.TextMaskFormat = MaskFormat.ExcludePromptAndLiterals
+					MaskedText.TextMaskFormat = MaskFormat.ExcludePromptAndLiterals
 					If SF.InitialValue.Length > 0 Then
-						MaskedCombo.Text = SF.InitialValue
+						MaskedText.Text = SF.InitialValue
 					End If
-					MaskedCombo = Nothing
 					'' We have a string with a display mask
 				End If
 			Else
@@ -817,7 +812,6 @@ Public Class BrowseDialogWindow : Inherits StandardForm
 
 					End Try
 				End If
-				DateCombo = Nothing
 			End If
 
 			TB.Name = "txt" & Idx.ToString
@@ -835,7 +829,7 @@ Public Class BrowseDialogWindow : Inherits StandardForm
 				AdvancedCombo.DropDownWidth = _ComboDropDownWidth
 				AdvancedCombo.Tag = Idx
 				tscSearchFields.FieldPanel.Controls.Add(AdvancedCombo)
-				If CType(_BusinessObject, Object).GetType.GetProperty(SF.FieldName).PropertyType Is GetType(String) Then
+				If _BusinessObject.GetType.GetProperty(SF.FieldName).PropertyType Is GetType(String) Then
 					Common.BuildDataTableFromEnum(GetType(UI.BrowseDialogAllSearchTypes), SortOrder.Ascending, AdvancedCombo, New String() {"Equals", "GreaterThan", "GreaterThanOrEqualTo", "LessThan", "LessThanOrEqualTo"}, False, False, 0)
 				Else
 					Common.BuildDataTableFromEnum(GetType(UI.BrowseDialogAllSearchTypes), SortOrder.Ascending, AdvancedCombo, New String() {"Exact", "BeginsWith", "EndsWith", "Contains"}, False, False, 0)
@@ -846,7 +840,7 @@ Public Class BrowseDialogWindow : Inherits StandardForm
 				AddAdvancedComboHandlers(AdvancedCombo)
 				' Keyed by the search control so ShowAdvancedOptions can place each combo over
 				' its field.
-				_OptionCombos.Add(CType(TB, Control), AdvancedCombo)
+				_OptionCombos.Add(TB, AdvancedCombo)
 			End If
 		Next
 	End Sub
@@ -913,9 +907,8 @@ Public Class BrowseDialogWindow : Inherits StandardForm
 		If sender.GetType Is GetType(MaskedTextbox) Then
 			Dim MaskedText As MaskedTextbox = CType(sender, MaskedTextbox)
 			If MaskedText.Text.Length > 0 Then
-				CType(sender, MaskedTextbox).SelectAll()
+				MaskedText.SelectAll()
 			End If
-			MaskedText = Nothing
 		End If
 	End Sub
 
@@ -999,24 +992,21 @@ Public Class BrowseDialogWindow : Inherits StandardForm
 	End Sub
 
 	Friend Sub ClearControls()
-		Dim MaskedCombo As MaskedTextbox
+		Dim MaskedText As MaskedTextbox
 		Dim SearchCombo As ComboBox
 		Dim DateCombo As DateTimePicker
 
 		For Each CurrentControl As Control In _Controls
 			If CurrentControl.GetType Is GetType(MaskedTextbox) Then
-				MaskedCombo = CType(CurrentControl, MaskedTextbox)
-				MaskedCombo.Text = ""
-				MaskedCombo = Nothing
+				MaskedText = CType(CurrentControl, MaskedTextbox)
+				MaskedText.Text = ""
 			ElseIf CurrentControl.GetType Is GetType(ComboBox) Then
 				SearchCombo = CType(CurrentControl, ComboBox)
 				' -1 marks no selection, which HasData treats as empty.
 				SearchCombo.SelectedValue = -1
-				SearchCombo = Nothing
 			Else
 				DateCombo = CType(CurrentControl, DateTimePicker)
 				DateCombo.Checked = False
-				DateCombo = Nothing
 			End If
 		Next
 		If _BrowseDialog.ResultsHiddenOnLoad Then ShowResultsPanel(False)
@@ -1088,29 +1078,26 @@ Public Class BrowseDialogWindow : Inherits StandardForm
 	End Function
 
 	Private Function HasData(ByVal CurrentControl As Control) As Boolean
-		Dim __HasData As Boolean = False
+		Dim FieldHasData As Boolean = False
 		_CurrentValue = Nothing
 
 		If CurrentControl.GetType Is GetType(MaskedTextbox) Then
 			Dim MaskedTB As MaskedTextbox = CType(CurrentControl, MaskedTextbox)
 			' Whitespace-only text counts as empty, but the untrimmed text is the value used.
-			__HasData = MaskedTB.Text.Trim.Length > 0
-			If __HasData Then _CurrentValue = MaskedTB.Text()
-			MaskedTB = Nothing
+			FieldHasData = MaskedTB.Text.Trim.Length > 0
+			If FieldHasData Then _CurrentValue = MaskedTB.Text()
 		ElseIf CurrentControl.GetType Is GetType(ComboBox) Then
 			Dim SearchCombo As ComboBox = CType(CurrentControl, ComboBox)
-			__HasData = Not CInt(SearchCombo.SelectedValue) = -1
-			If __HasData Then _CurrentValue = SearchCombo.SelectedValue
-			SearchCombo = Nothing
+			FieldHasData = Not CInt(SearchCombo.SelectedValue) = -1
+			If FieldHasData Then _CurrentValue = SearchCombo.SelectedValue
 		Else
 			Dim DateCombo As DateTimePicker = CType(CurrentControl, DateTimePicker)
 			' An unchecked picker adds no criterion.
-			__HasData = DateCombo.Checked
-			If __HasData Then _CurrentValue = DateCombo.Value.Date
-			DateCombo = Nothing
+			FieldHasData = DateCombo.Checked
+			If FieldHasData Then _CurrentValue = DateCombo.Value.Date
 		End If
 
-		Return __HasData
+		Return FieldHasData
 	End Function
 
 	Private Sub BrowseDialogWindow_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated
@@ -1152,7 +1139,7 @@ Public Class BrowseDialogWindow : Inherits StandardForm
 		If lvResults.SelectedRowCount > 0 Then CopyDataAndCloseForm()
 	End Sub
 
-	Private Sub lvResults_SelectedIndexChanged() Handles lvResults.SelectedRowChanged
+	Private Sub lvResults_SelectedRowChanged() Handles lvResults.SelectedRowChanged
 		Try
 			' Any failure casting the selected value or notifying the panel clears the
 			' selection.
@@ -1169,7 +1156,7 @@ Public Class BrowseDialogWindow : Inherits StandardForm
 	Private Sub FieldSelectionPopup_CloseUp(ByVal sender As Object, ByVal e As System.EventArgs) Handles FieldSelectionPopup.CloseUp
 		' The popup's result replaces the adjusted fields, and the controls are rebuilt from
 		' it.
-		CopyAdjustFieldsFrom(BrowseDialogFieldSelection1.AdjsutedSearchFields)
+		CopyAdjustFieldsFrom(BrowseDialogFieldSelection1.AdjustedSearchFields)
 		ReCreateControls()
 	End Sub
 
@@ -1187,8 +1174,8 @@ Public Class BrowseDialogWindow : Inherits StandardForm
 		' Nothing is saved when the registry key is empty.
 		If BrowseRegistry.RegistryKey.Length > 0 Then
 			With Me.BrowseRegistry
-				.WriteValue("LeftSplitterDistance", LeftSplit.SplitterPosition)
-				.WriteValue("SideSplitterDistance", MainSplit.SplitterPosition)
+				.WriteValue(ControlConstants.REG_Browse_LeftSplitterDistance, LeftSplit.SplitterPosition)
+				.WriteValue(ControlConstants.REG_Browse_SideSplitterDistance, MainSplit.SplitterPosition)
 
 				For Each SearchField As SearchFieldItem In _AdjustedSearchFields
 					' Only visible field names are saved, in display order.
@@ -1197,7 +1184,7 @@ Public Class BrowseDialogWindow : Inherits StandardForm
 					If SearchField.Visible Then SavedFields.Add(SearchField.FieldName)
 				Next
 
-				.WriteValue("SearchFields", SavedFields.ToArray)
+				.WriteValue(ControlConstants.REG_Browse_SearchFields, SavedFields.ToArray)
 			End With
 		End If
 	End Sub
