@@ -133,7 +133,7 @@ Public Class ButtonEdit
 			' Clearing or replacing the value only changes the stored reference; nothing is
 			' called on the object held before.
 			If Not DesignMode AndAlso Not Value Is Nothing Then
-				Value.AddToListOfBoundControls(CType(Me, IBusinessBindable))
+				Value.AddToListOfBoundControls(Me)
 			End If
 
 			' The value must be a BusinessLayer. Any other BusinessLayerBase makes this cast

@@ -121,7 +121,7 @@ Public Class CalcEdit
 			' assignment registers again. Assigning a value leaves BusinessObjectEvaluated
 			' unchanged, so a later first read still makes the defaulting attempt.
 			If Not DesignMode AndAlso Not Value Is Nothing Then
-				Value.AddToListOfBoundControls(CType(Me, IBusinessBindable))
+				Value.AddToListOfBoundControls(Me)
 			End If
 
 			' Any BusinessLayerBase that is not a BusinessLayer makes this cast throw, after

@@ -114,7 +114,7 @@ Public Class CheckEdit
 			' Registration happens only at run time for a non-null value, and each assignment
 			' registers again. Assigning does not touch BusinessObjectEvaluated.
 			If Not DesignMode AndAlso Not Value Is Nothing Then
-				Value.AddToListOfBoundControls(CType(Me, IBusinessBindable))
+				Value.AddToListOfBoundControls(Me)
 			End If
 
 			' Any BusinessLayerBase that is not a BusinessLayer makes this cast throw, after
@@ -208,7 +208,7 @@ Public Class CheckEdit
 			' only the key is stored. Any exception is swallowed, so this setter never throws.
 			Try
 				If (Not DesignMode) Then
-					Localization.SetLocalizationOnControl(CType(Me, ILocalizable))
+					Localization.SetLocalizationOnControl(Me)
 				End If
 			Catch ex As Exception
 				' There is not much we can do here except make sure the property
@@ -287,7 +287,7 @@ Public Class CheckEdit
 						' Nothing.
 						If Array.IndexOf(DesignHost.RootComponent.GetType.GetInterfaces(), GetType(IContainerControl)) <= -1 AndAlso Not DesignHost.RootComponent Is Me Then
 							Dim ErrorMsg As String
-							ErrorMsg = "The object that the business object has been dropped on must implement " & Chr(13) & Chr(10)
+							ErrorMsg = "The object that the business object has been dropped on must implement " & vbCrLf
 							ErrorMsg += "VelmeNex.StrataFrame.UI.Windows.Forms.IContainerControl."
 							' The field stays Nothing after the message. Every later
 							' design-time read repeats this check and shows the message again.
@@ -313,7 +313,7 @@ Public Class CheckEdit
 			' initialization, and each such assignment queues it again. In design mode the
 			' value is only stored.
 			If Not DesignMode AndAlso Not Value Is Nothing Then
-				Value.AddObjectToInitOnLoad(CType(Me, IInitOnFormLoad))
+				Value.AddObjectToInitOnLoad(Me)
 			End If
 
 			_ParentContainer = Value
@@ -356,7 +356,7 @@ Public Class CheckEdit
 	Protected Sub InitializeObject()
 		' Unlike the LocalizationKey setter, this call is not wrapped in Try, so a lookup
 		' failure propagates to whoever runs load-time initialization.
-		Localization.SetLocalizationOnControl(CType(Me, ILocalizable))
+		Localization.SetLocalizationOnControl(Me)
 	End Sub
 
 	''' <summary>Default process to initialize the object based on defined

@@ -36,7 +36,7 @@ Partial Public Class ComboBoxEdit
     Private _Sorted As Boolean = True
     Private _EnumTreatNumberAsCap As Boolean = False
     Private _EnumSeparateOccurences As Integer = 0
-    Private _ValueMemeberDataType As ListValueMemberDataType = Nothing
+    Private _ValueMemberDataType As ListValueMemberDataType = Nothing
     Public Event ListPopulating(ByVal e As ListPopulatingEventArgs) Implements IListControl.ListPopulating
 
     Private _BusinessObject As BusinessLayer
@@ -281,10 +281,10 @@ Partial Public Class ComboBoxEdit
     <Description("In a non-bound control population, the data type that will be used so that casts accurately represent the data type & value of the item.")> _
     Public Property ValueMemberDataType() As ListValueMemberDataType Implements IListControl.ValueMemberDataType
         Get
-            Return _ValueMemeberDataType
+            Return _ValueMemberDataType
         End Get
         Set(ByVal value As ListValueMemberDataType)
-            _ValueMemeberDataType = value
+            _ValueMemberDataType = value
         End Set
     End Property
 
@@ -474,7 +474,7 @@ Partial Public Class ComboBoxEdit
             ' The control registers with the business object's bound controls only at run
             ' time. In the designer the object is stored without registering.
             If Me.DesignMode = False AndAlso value IsNot Nothing Then
-                value.AddToListOfBoundControls(CType(Me, IBusinessBindable))
+                value.AddToListOfBoundControls(Me)
             End If
 
             _BusinessObject = value
@@ -576,11 +576,11 @@ Partial Public Class ComboBoxEdit
 #End Region
 
 #Region " Populate Load Options and Methods "
-    Private Function ShouldSerializePopulateOnFormLoad() As Boolean
+    Private Function ShouldSerializePopulateOnLoad() As Boolean
         ' Only a choice other than AsDefined is written to designer code.
         Return Not (_PopulateOnLoad = PopulateOnLoadOptions.AsDefined)
     End Function
-    Private Sub ResetPopulateOnFormLoad()
+    Private Sub ResetPopulateOnLoad()
         _PopulateOnLoad = PopulateOnLoadOptions.AsDefined
     End Sub
 

@@ -39,10 +39,10 @@ Public Class DateEdit
 
         ' This adds the drop-down button that opens the calendar.
         Properties.Buttons.AddRange(New DevExpress.XtraEditors.Controls.EditorButton() {New DevExpress.XtraEditors.Controls.EditorButton(DevExpress.XtraEditors.Controls.ButtonPredefines.Combo)})
-        CType(Properties, DevExpress.XtraEditors.Repository.RepositoryItemTextEdit).Mask.AutoComplete = DevExpress.XtraEditors.Mask.AutoCompleteType.None
+        Properties.Mask.AutoComplete = DevExpress.XtraEditors.Mask.AutoCompleteType.None
         ' The advancing-caret mask moves to the next date part as digits are typed, with no
         ' autocomplete.
-        CType(Properties, DevExpress.XtraEditors.Repository.RepositoryItemTextEdit).Mask.MaskType = DevExpress.XtraEditors.Mask.MaskType.DateTimeAdvancingCaret
+        Properties.Mask.MaskType = DevExpress.XtraEditors.Mask.MaskType.DateTimeAdvancingCaret
         ' The editor treats this date as empty and shows NullText instead, so a record holding
         ' it displays as a blank date.
         Properties.NullDate = "01/01/1800 12:00:00 AM"
