@@ -657,8 +657,6 @@ Public Class EnhancedList
 
     Private Function CreateDataRow(ByVal DataSource As DataTable, ByVal BusinessObject As Business.BusinessLayer) As DataRow
         Dim DataRow As DataRow = DataSource.NewRow
-        Dim UseGroup As Boolean = False
-        Dim GroupName As String = ""
         Dim index As Integer
 
         Dim args As EnhancedRowPopulatingEventArgs = Nothing
@@ -688,22 +686,20 @@ Public Class EnhancedList
             ' A row is grouped only if the handler set UseGroup and gave non-empty header
             ' text. The group column is created on the first such row.
             If args.UseGroup AndAlso args.GroupHeaderText.Length > 0 Then
-                UseGroup = False
-                GroupName = args.GroupHeaderText
                 Me.VerifyGroupColumn()
-                DataRow("ColGroup") = GroupName
+                DataRow("ColGroup") = args.GroupHeaderText
             End If
 
             Dim ColumnIndex As Integer
-            Dim obj() As Object
+            Dim DisplayFieldValues() As Object
 
-            ' obj follows DisplayFieldNames order, so {0} in a FormatString is the first
-            ' display field. For example, "{0} ({1})" with values Red and 12 gives "Red (12)".
-            ' With no display fields obj is empty.
-            ReDim obj(.DisplayFieldNames.Count - 1)
+            ' DisplayFieldValues follows DisplayFieldNames order, so {0} in a FormatString is
+            ' the first display field. For example, "{0} ({1})" with values Red and 12 gives
+            ' "Red (12)". With no display fields it is empty.
+            ReDim DisplayFieldValues(.DisplayFieldNames.Count - 1)
 
             For ColumnIndex = 0 To .DisplayFieldNames.Count - 1
-                obj(ColumnIndex) = BusinessObject(.DisplayFieldNames(ColumnIndex))
+                DisplayFieldValues(ColumnIndex) = BusinessObject(.DisplayFieldNames(ColumnIndex))
             Next
 
             ' SelectedItemValue reads this value back.
@@ -717,7 +713,7 @@ Public Class EnhancedList
                 Dim column As ListViewPopulationColumn = .FormatColumns(index)
 
                 If column.PopulationType = ListViewColumnPopulationType.Queued Then
-                    DataRow("Col" + index.ToString) = String.Format(column.FormatString, obj)
+                    DataRow("Col" + index.ToString) = String.Format(column.FormatString, DisplayFieldValues)
                 Else
                     ' Any column that is not Queued reads the slot created before
                     ' RowPopulating.

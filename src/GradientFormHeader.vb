@@ -135,9 +135,7 @@ Public Class GradientFormHeader
 
         ' A True result keeps the current direction as the designer set it. No skin value is
         ' applied.
-        Dim ReturnValue As Boolean = ShouldSerializeGradientDirection()
-
-        If ReturnValue = True Then
+        If ShouldSerializeGradientDirection() Then
             Return
         End If
 
@@ -177,9 +175,7 @@ Public Class GradientFormHeader
         ' the shadow is on, so a skin can turn the shadow off but never on. For example, Shadow
         ' True with "iMaginary" paints without a shadow, while Shadow False stays False for every
         ' skin.
-        Dim ReturnValue As Boolean = _Shadow
-
-        If ReturnValue = False Then
+        If Not _Shadow Then
             Return
         End If
 
@@ -215,9 +211,7 @@ Public Class GradientFormHeader
     ''' <param name="StyleName">The name of the style for which to set the color.</param>
     Private Sub SetPrimaryGradient(ByVal StyleName As String)
 
-        Dim ReturnValue As Boolean = ShouldSerializePrimaryGradient()
-
-        If ReturnValue = True Then
+        If ShouldSerializePrimaryGradient() Then
             Return
         End If
 
@@ -255,9 +249,7 @@ Public Class GradientFormHeader
     ''' <param name="StyleName">The name of the style for which to set the color.</param>
     Private Sub SetSecondaryGradient(ByVal StyleName As String)
 
-        Dim ReturnValue As Boolean = ShouldSerializeSecondaryGradient()
-
-        If ReturnValue = True Then
+        If ShouldSerializeSecondaryGradient() Then
             Return
         End If
 
@@ -294,9 +286,7 @@ Public Class GradientFormHeader
     ''' <param name="StyleName">The name of the style for which to set the color.</param>
     Private Sub SetTitleColor(ByVal StyleName As String)
 
-        Dim ReturnValue As Boolean = ShouldSerializeTitleColor()
-
-        If ReturnValue = True Then
+        If ShouldSerializeTitleColor() Then
             Return
         End If
 
@@ -335,9 +325,7 @@ Public Class GradientFormHeader
     ''' <param name="StyleName">The name of the style for which to set the color.</param>
     Private Sub SetLineColor(ByVal StyleName As String)
 
-        Dim ReturnValue As Boolean = ShouldSerializeLineColor()
-
-        If ReturnValue = True Then
+        If ShouldSerializeLineColor() Then
             Return
         End If
 

@@ -307,14 +307,14 @@ Public Class MaintenanceFormBarManager
             ' matters since both constructors call this method.
             If _Toolbar.LinksPersistInfo(0).Item.Name.Equals("cmdNew", StringComparison.OrdinalIgnoreCase) = True Then
                 'The browse button should be behind the new button so move it forward.
-                Dim TempInfo As LinkPersistInfo = CType(_Toolbar.LinksPersistInfo(0), DevExpress.XtraBars.LinkPersistInfo)
+                Dim TempInfo As LinkPersistInfo = _Toolbar.LinksPersistInfo(0)
                 _Toolbar.LinksPersistInfo.RemoveAt(0)
                 _Toolbar.LinksPersistInfo.Insert(1, TempInfo)
             End If
         Else
             If _Toolbar.LinksPersistInfo(0).Item.Name.Equals("cmdBrowse", StringComparison.OrdinalIgnoreCase) = True Then
                 'The new button should be behind the browse button so move it forward.
-                Dim TempInfo As LinkPersistInfo = CType(_Toolbar.LinksPersistInfo(0), DevExpress.XtraBars.LinkPersistInfo)
+                Dim TempInfo As LinkPersistInfo = _Toolbar.LinksPersistInfo(0)
                 _Toolbar.LinksPersistInfo.RemoveAt(0)
                 _Toolbar.LinksPersistInfo.Insert(1, TempInfo)
             End If
@@ -418,8 +418,8 @@ Public Class MaintenanceFormBarManager
     End Function
 
     Private Sub HandleNavigated(ByVal e As NavigatedEventArgs) Handles _ParentForm.FormNavigated
-        Dim Enabled As Boolean = False 'Determines if the First button should be enabled.
-        Dim SubEnabled As Boolean = False 'Determines if the Previous button should be enabled.
+        Dim FirstEnabled As Boolean = False
+        Dim PreviousEnabled As Boolean = False
         Dim NextEnabled As Boolean = False
         Dim LastEnabled As Boolean = False
 
@@ -439,8 +439,8 @@ Public Class MaintenanceFormBarManager
                         NextEnabled = True
                     End If
                     If RowCount > 0 AndAlso CurrentIndex > 0 Then
-                        Enabled = True
-                        SubEnabled = True
+                        FirstEnabled = True
+                        PreviousEnabled = True
                     End If
                 End If
                 ' Exit For sits outside the If, so only the first navigate BO is ever
@@ -453,11 +453,11 @@ Public Class MaintenanceFormBarManager
         'Now set the enable property for the buttons using these local variables instead
         'of the actual properties.  This avoids an endless thrashing loop of the ui with many
         'enable calls when none of the information has actually changed.
-        If _Toolbar.cmdFirst.Enabled <> Enabled Then
-            _Toolbar.cmdFirst.Enabled = Enabled
+        If _Toolbar.cmdFirst.Enabled <> FirstEnabled Then
+            _Toolbar.cmdFirst.Enabled = FirstEnabled
         End If
-        If _Toolbar.cmdPrevious.Enabled <> SubEnabled Then
-            _Toolbar.cmdPrevious.Enabled = SubEnabled
+        If _Toolbar.cmdPrevious.Enabled <> PreviousEnabled Then
+            _Toolbar.cmdPrevious.Enabled = PreviousEnabled
         End If
         If _Toolbar.cmdNext.Enabled <> NextEnabled Then
             _Toolbar.cmdNext.Enabled = NextEnabled
