@@ -734,8 +734,8 @@ Public Class BrowseDialogWindow : Inherits StandardForm
 		Dim G As Graphics = Me.CreateGraphics
 
 		For Each CurrentLabel As Label In _Labels
-			Dim SIZE As SizeF = G.MeasureString(CurrentLabel.Text, CurrentLabel.Font)
-			If SIZE.Width > Width Then Width = Convert.ToInt32(SIZE.Width)
+			Dim TextSize As SizeF = G.MeasureString(CurrentLabel.Text, CurrentLabel.Font)
+			If TextSize.Width > Width Then Width = Convert.ToInt32(TextSize.Width)
 		Next
 
 		For Each CurrentLabel As Label In _Labels
@@ -862,10 +862,10 @@ Public Class BrowseDialogWindow : Inherits StandardForm
 
 		' Needs at least one search control. Every ancestor up to the form is made a tab stop
 		' again so Tab can reach the fields.
-		Dim Parnt As Control = LastControl.Parent
-		Do Until Parnt Is Nothing
-			Parnt.TabStop = True
-			Parnt = Parnt.Parent
+		Dim Ancestor As Control = LastControl.Parent
+		Do Until Ancestor Is Nothing
+			Ancestor.TabStop = True
+			Ancestor = Ancestor.Parent
 		Loop
 
 		cmdOK.TabStop = True
